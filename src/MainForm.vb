@@ -417,8 +417,10 @@ Public Class MainForm
                     ' the file, so only lines written afterwards are read.
                     m_pFileMarker.szFirstLine = m_sreader.ReadLine()
 
-                    ' Set the current position to this large value
+                    ' Set the current position to this large value, and drop what the reader
+                    ' had already buffered past the first line
                     m_sreader.BaseStream.Seek(0, System.IO.SeekOrigin.End)
+                    m_sreader.DiscardBufferedData()
 
                     bRet = True
                 End If

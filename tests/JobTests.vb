@@ -41,4 +41,19 @@ Public Class JobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SeekSkipsWhatIsAlreadyInTheNewestLog()
+        Dim folder As String = NewLogFolder()
+        AddToLog(folder, 0, Invite, Ok)
+        Using form As MainForm = Start(folder, 1)
+            form.btnParseIncremental.PerformClick()
+            form.btnSeekPosition.PerformClick()
+            Assert.False(form.btnSeekPosition.Enabled)
+
+            AddToLog(folder, 0, Bye)
+            form.btnParseIncremental.PerformClick()
+            Assert.Equal({ByeRow}, Rows(form))
+        End Using
+    End Sub
+
 End Class
