@@ -896,7 +896,8 @@ Public Class MainForm
                 ' With nothing selected, the search starts at the first packet.
                 nCursor = lvwHeaders.SelectedIndices.Item(0)
             Catch e1 As Exception
-                ' The selected indices is empty
+                ' The selected indices is empty, so no previous match counts
+                nLastMatch = -1
             End Try
 
             Dim nextOne As System.Collections.IEnumerator

@@ -56,4 +56,23 @@ Public Class JobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FindNextStepsFromTheFirstPacketThroughTheMatchesWithoutWrapping()
+        Dim folder As String = NewLogFolder()
+        AddToLog(folder, 0, Register, Unauthorized, Invite)
+        Using form As MainForm = Start(folder, 1)
+            form.btnParseIncremental.PerformClick()
+            form.btnFind.PerformClick()
+            form.m_FindDialog.txtStringToSearch.Text = "register"
+
+            form.m_FindDialog.btnFind.PerformClick()
+            Assert.Equal({0}, Selected(form))
+            Assert.Equal(Body("REGISTER sip:example.test SIP/2.0", "CSeq: 1 REGISTER"), form.txtDetails.Text)
+            form.m_FindDialog.btnFind.PerformClick()
+            Assert.Equal({1}, Selected(form))
+            form.m_FindDialog.btnFind.PerformClick()
+            Assert.Equal({1}, Selected(form))
+        End Using
+    End Sub
+
 End Class
