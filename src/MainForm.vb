@@ -113,7 +113,8 @@ Public Class MainForm
             ' and index 2 give lcapi2.log.
             m_fsw.Filter = m_szLogFilePrefix & "*.log"
             ' Both appends (Changed) and newly created log files (Created) run an incremental
-            ' pass. No events are raised until auto refresh turns them on.
+            ' pass on this form's thread. No events are raised until auto refresh turns them on.
+            m_fsw.SynchronizingObject = Me
             AddHandler m_fsw.Changed, New System.IO.FileSystemEventHandler(AddressOf OnChanged)
             AddHandler m_fsw.Created, New System.IO.FileSystemEventHandler(AddressOf OnChanged)
 

@@ -148,6 +148,7 @@ Public Class JobTests
     Public Sub AutoRefreshListsAppendedPacketsByItself()
         Dim folder As String = NewLogFolder()
         AddToLog(folder, 0, Register)
+        Control.CheckForIllegalCrossThreadCalls = True
         Using form As MainForm = Start(folder, 1)
             form.btnParseIncremental.PerformClick()
             form.mnuAutoRefresh.PerformClick()
