@@ -869,10 +869,12 @@ Public Class MainForm
 
         If m_fAutoRefresh = True Then
             ' The newest row is selected and scrolled into view so the list follows the log during
-            ' auto refresh.
-            lvItem = lvwHeaders.Items(lvwHeaders.Items.Count - 1)
-            lvItem.Selected = True
-            lvItem.EnsureVisible()
+            ' auto refresh. An empty list has no row to select.
+            If lvwHeaders.Items.Count > 0 Then
+                lvItem = lvwHeaders.Items(lvwHeaders.Items.Count - 1)
+                lvItem.Selected = True
+                lvItem.EnsureVisible()
+            End If
         End If
 
         If (m_IsFiltered = True) Then

@@ -163,6 +163,22 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub AutoRefreshPassWithAnEmptyListKeepsTheStatus()
+        Dim folder As String = NewLogFolder()
+        AddToLog(folder, 0, Register)
+        Using form As MainForm = Start(folder, 1)
+            form.btnParseIncremental.PerformClick()
+            FilterOn(form, "BYE")
+            form.mnuAutoRefresh.PerformClick()
+
+            AddToLog(folder, 0, Invite)
+            Assert.True(WaitFor(Function() form.m_fstream.Position = New FileInfo(LogFile(folder, 0)).Length))
+            Assert.Empty(Rows(form))
+            Assert.Equal("Filtered on : {BYE}", form.statusBar.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LcapiFormatIsSavedWhenTheWindowExits()
         Dim form As MainForm = Start(NewLogFolder())
         Assert.Equal("RTCMon", Answering(Sub(box) Press(box, "OK"), AddressOf form.mnuLCAPIFormat.PerformClick))
