@@ -889,7 +889,7 @@ Public Class MainForm
     ' Upon finding a match,
     '	-	highlight the item in the ListView
     ' 	-	also, display the appropriate packet contents in the txtDetails Textbox contents
-    Private nLastMatch As Integer
+    Private nLastMatch As Integer = -1
     Public Function LViewSearch(ByVal szStringToSearch As String)
         Try
             Dim bFound As Boolean

@@ -65,6 +65,10 @@ Public Class JobTests
             form.btnFind.PerformClick()
             form.m_FindDialog.txtStringToSearch.Text = "register"
 
+            form.lvwHeaders.Items(0).Selected = True
+            form.m_FindDialog.btnFind.PerformClick()
+            Assert.Equal({0}, Selected(form))
+            form.lvwHeaders.SelectedItems.Clear()
             form.m_FindDialog.btnFind.PerformClick()
             Assert.Equal({0}, Selected(form))
             Assert.Equal(Body("REGISTER sip:example.test SIP/2.0", "CSeq: 1 REGISTER"), form.txtDetails.Text)
