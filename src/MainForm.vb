@@ -91,7 +91,7 @@ Public Class MainForm
             ReadSettingsFromRegistry()
             ' Must follow ReadSettingsFromRegistry, because the tracing key name and the watched
             ' file names depend on m_szLogFilePrefix.
-            Dim lErrCode As Integer = GetTracingInfoFromRegistry()
+            GetTracingInfoFromRegistry()
 
             ' Initialize
             m_ExDialog = New ExceptionDialog
@@ -220,7 +220,7 @@ Public Class MainForm
                 m_sreader = New System.IO.StreamReader(m_fstream)
 
                 ' Parse the SIP packet and add them to a Queue
-                Dim nRetVal As Integer = ReadSIPPacketsFromLogFile()
+                ReadSIPPacketsFromLogFile()
                 ' Update the member variables for File Marker
                 m_pFileMarker.szFirstLine = "<Error>"
                 Try
@@ -258,8 +258,6 @@ Public Class MainForm
         Try
 
 
-            ' Parse the SIP packet and add them to a Queue
-            Dim nRetVal As Integer
             ' In auto refresh the queue and rows are kept, so UpdateListView appends only the
             ' packets read in this pass.
             If m_fAutoRefresh = False Then
@@ -293,7 +291,7 @@ Public Class MainForm
                         m_sreader = New System.IO.StreamReader(m_fstream)
 
                         ' Parse the SIP packet and add them to a Queue
-                        nRetVal = ReadSIPPacketsFromLogFile()
+                        ReadSIPPacketsFromLogFile()
 
                         ' Update the member variables for the FileMarker structure
                         m_pFileMarker.lIndex = i
@@ -322,7 +320,7 @@ Public Class MainForm
             ' reading continues from where the last pass stopped.
             If szFirstLine.Equals(m_pFileMarker.szFirstLine) = True Then
                 ' This is the case where we were able to "seek" till the last read line
-                nRetVal = ReadSIPPacketsFromLogFile()
+                ReadSIPPacketsFromLogFile()
             Else
                 ' This is the case where we were unable to find the last read line
                 '	This can happen when
@@ -359,7 +357,7 @@ Public Class MainForm
                         m_sreader = New System.IO.StreamReader(m_fstream)
 
                         ' Parse the SIP packet and add them to a Queue
-                        nRetVal = ReadSIPPacketsFromLogFile()
+                        ReadSIPPacketsFromLogFile()
 
                         ' Update the member variables for the FileMarker structure
                         m_pFileMarker.lIndex = i
@@ -381,7 +379,7 @@ Public Class MainForm
         ' Finally, parse the remaining lines in the file
         ' Update it's contents against the ListView control
 
-        Dim nRetVal1 As Integer = UpdateListView()
+        UpdateListView()
     End Sub
 
     ' Re-positions the File Marker to the end of the file
