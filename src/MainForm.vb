@@ -108,7 +108,7 @@ Public Class MainForm
             ' Start the open file watcher
             m_fsw = New System.IO.FileSystemWatcher
             m_fsw.Path = m_szFileDirectory
-            m_fsw.NotifyFilter = CType((System.IO.NotifyFilters.LastWrite Or System.IO.NotifyFilters.Size), System.IO.NotifyFilters)
+            m_fsw.NotifyFilter = System.IO.NotifyFilters.LastWrite Or System.IO.NotifyFilters.Size
             ' Matches the names built from the same prefix and index, for example prefix "lcapi"
             ' and index 2 give lcapi2.log.
             m_fsw.Filter = m_szLogFilePrefix & "*.log"
