@@ -650,7 +650,7 @@ Public Class MainForm
             Dim szLine As String
             Dim nSendingPacketIndex As Integer
             Dim nReceivedPacketIndex As Integer
-            Dim nPacketHeaderCounter As Integer
+            Dim nPacketHeaderIndex As Integer
             Dim bFound As Boolean
             Dim packet As SipPacket
             Dim nEndOfPacketIndex As Integer
@@ -676,7 +676,7 @@ Public Class MainForm
                 ' A marker must start after column 0 of the line; the text before it holds the
                 ' timestamp.
                 If (nSendingPacketIndex > 0 Or nReceivedPacketIndex > 0) Then
-                    ' Create a new FileSipPacket instance
+                    ' Create a new SipPacket instance
                     packet = New SipPacket()
                     ' Example Contents of a line in the file :
                     ' " 11:42:51.33  2916  3388  OE  INFO  :: Data Received - <address>:<port>"
@@ -689,9 +689,9 @@ Public Class MainForm
                         packet.szDestination = szLine.Substring(nReceivedPacketIndex + DATA_RECEIVED.Length)
                         szLineToFind = END_OF_RECVPACKET
                     End If
-                    nPacketHeaderCounter = szLine.IndexOf(" ")
+                    nPacketHeaderIndex = szLine.IndexOf(" ")
                     ' The timestamp is the text before the first space of the marker line.
-                    packet.szTimeStamp = szLine.Substring(0, nPacketHeaderCounter)
+                    packet.szTimeStamp = szLine.Substring(0, nPacketHeaderIndex)
                     bFound = False
                     lCount = 0
                     fIsSkipLine = False
@@ -700,16 +700,16 @@ Public Class MainForm
                         ' If the file ends in the middle of a packet, the inner Catch ends this
                         ' loop and the partial packet is still enqueued below.
                         Do While bFound = False
-                            ' Read all the lines and add them to the szBody attribute of the FileSipPacket class
+                            ' Read all the lines and add them to the szBody attribute of the SipPacket structure
                             szLine = m_sreader.ReadLine()
                             '  Since RTC tends to add additional whitespace from the Header-string
                             If lCount = 0 Then
                                 ' We are dealing with the Header contents
-                                nPacketHeaderCounter = szLine.IndexOf(":: ")
+                                nPacketHeaderIndex = szLine.IndexOf(":: ")
                                 ' Only the first line after the marker becomes szHeader: the text
                                 ' after ":: ", or the whole line when it has no such prefix.
-                                If nPacketHeaderCounter > 0 Then
-                                    packet.szHeader = szLine.Substring(nPacketHeaderCounter + 3)
+                                If nPacketHeaderIndex > 0 Then
+                                    packet.szHeader = szLine.Substring(nPacketHeaderIndex + 3)
                                 Else
                                     ' We have whitespace, for some reason RTC
                                     '	logged an empty string
@@ -743,7 +743,7 @@ Public Class MainForm
                             '		i)   "INFO  :............" and will break when we found the start
                             '			 of the next SIP packet
                             ' 	We will also need to strip off NULL values from the string and place them in the
-                            ' 	szBody member variable of the FileSipPacket class member variable packet
+                            ' 	szBody member variable of the SipPacket structure member variable packet
 
                             ' Start enqueueing the remaining lines into the szBody part
                             nEndOfPacketIndex = szLine.IndexOf(szLineToFind)
